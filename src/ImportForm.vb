@@ -273,10 +273,10 @@ Public Class ImportForm
 
         mblnChk_Cancel = False
 
-        ' Repeats until the header holds a code above 0. Each failed check opens the lookup popup.
+        ' Repeats until a known operator is checked. Each failed check opens the lookup popup.
         Call subTANTO_Get(False)
         CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "####0")
-        Do While CLng(CntHP.mcntHP_NAME(8)) <= 0
+        Do While mblnERR_On
             Call subTANTO_Get(False)
         Loop
 

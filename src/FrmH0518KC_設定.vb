@@ -1,0 +1,3 @@
+Public Class FrmH0518KC_設定
+    Inherits Form
+End Class
