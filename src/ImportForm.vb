@@ -287,6 +287,11 @@ Public Class ImportForm
         ' Called once, because each SubDataTable_ method adds its key column, and adding the same
         ' column name again throws.
         Call SubDataTable_set()
+
+        If gblnAutoExecute Then
+            Environment.ExitCode = AutoExecute()
+            Me.Close()
+        End If
     End Sub
 #End Region
 #Region "ステータスバー処理 "
@@ -1456,6 +1461,8 @@ Public Class ImportForm
             .mlngCD = 0
 
             .mintERR = 0
+            .mintSyoriDate = gintSTART_Date
+            .mintSyoriTime = gintSTART_Time
             ' The error text starts as a single space, and each error adds ",text". Example: "
             ' ,名前(B),(重複:5)".
             .mstrErr = " "
@@ -1501,7 +1508,7 @@ Public Class ImportForm
         If System.IO.Directory.Exists(strFolder) Then
             For Each strFileName In System.IO.Directory.GetFiles(strFolder, strFileHead & "_*.csv")
                 'ファイル名の日付による削除処理
-                intFileData = Replace(Replace(Replace(strFileName, strFolder, ""), "\" & strFileHead & "_", ""), ".csv", "")
+                intFileData = Replace(Replace(System.IO.Path.GetFileName(strFileName), strFileHead & "_", ""), ".csv", "")
                 If intFileData < intDelDate Then
                     System.IO.File.Delete(strFileName)
                 End If
@@ -1620,6 +1627,8 @@ Public Class ImportForm
         Call sub帳票ヘッダー項目定義変換処理(strData, 0)
 
         gstrPrinterNm = mXml画面定義.Xmlプリンター
+        gstrCSV_File_Path = mXml画面定義.Xmlファイルパス
+        gstrCSV_File_Name = mXml画面定義.Xmlファイル名
 
 
         ' Items 12 and 13 reuse the layout: field 0 is the archive folder, field 1 the file
@@ -1939,10 +1948,10 @@ Public Class ImportForm
         gblnInsert = chkNEW.Checked
         gblnUpdate = chkUPDATE.Checked
 
-        Call sub実行処理_Main()
-        ' Runs whether or not sub実行処理_Main succeeded. It archives every row and then deletes the
-        ' source file.
-        Call Fnc実行後処理()
+        ' Only after a run that succeeded: it archives every row and then deletes the source file.
+        If sub実行処理_Main() Then
+            Call Fnc実行後処理()
+        End If
 
     End Sub
 #Region "実行処理 Main"
@@ -1952,7 +1961,7 @@ Public Class ImportForm
     ''' </summary>
     ''' <remarks></remarks>
     ''' ***************************************************************
-    Private Sub sub実行処理_Main()
+    Private Function sub実行処理_Main() As Boolean
 
         Dim intCount As Integer
         Dim intMaxCount As Integer
@@ -2012,9 +2021,9 @@ Public Class ImportForm
         Else
             MsgBox("実行中にエラーが発生しました。")
         End If
-        Exit Sub
+        Return Fnc_Main_Flag
 
-    End Sub
+    End Function
     Private Function FncWrite_Item_main(ByVal intLine As Integer) As Boolean
 
         FncWrite_Item_main = True

@@ -118,6 +118,7 @@ Module ModH0518KC_Main
     Public gstrCSV_File_Name As String
     Public gstrCSV_File_Co As Integer
     Public gstrCSV_File_Path As String
+    Public gblnAutoExecute As Boolean
     Public gintOK_Co As Integer
     Public gintNG_Co As Integer
     Public gintWrite_Co As Integer

@@ -150,3 +150,40 @@ Friend Module Ui
         Return Xml.Linq.XDocument.Parse(IniText).Root.Element("Xmlオラクル").Value
     End Function
 End Module
+
+''' <summary>Files of the CSV tests, in a folder of their own.</summary>
+Friend Module Files
+    Friend ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "qrs-tests")
+
+    ''' <summary>A CSV with the kind line and the header line of the default definition.</summary>
+    Friend Function Csv(ByVal strName As String, ParamArray rows() As String) As String
+        Directory.CreateDirectory(Folder)
+        Dim strFile As String = Path.Combine(Folder, strName)
+        File.WriteAllLines(strFile, {"担当者", "サービス,名前,店舗"}.Concat(rows))
+        Return strFile
+    End Function
+
+    ''' <summary>
+    ''' Writes the default screen definition with its CSV folder and file and its archive
+    ''' folders pointed at the test folder.
+    ''' </summary>
+    Friend Sub PointDefinitionAt(ByVal strFile As String)
+        Dim sjis As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+        If Not File.Exists(DefinitionFile) Then Start().Dispose()
+        Dim strXml As String = File.ReadAllText(DefinitionFile, sjis)
+        strXml = Text.RegularExpressions.Regex.Replace(strXml, "<Xmlファイルパス>.*</Xmlファイルパス>", "<Xmlファイルパス>" & Folder & "</Xmlファイルパス>")
+        strXml = Text.RegularExpressions.Regex.Replace(strXml, "<Xmlファイル名>.*</Xmlファイル名>", "<Xmlファイル名>" & strFile & "</Xmlファイル名>")
+        strXml = strXml.Replace("c:\Mate\READ_OK_FILE", Path.Combine(Folder, "ok")).Replace("c:\Mate\READ_NG_FILE", Path.Combine(Folder, "ng"))
+        File.WriteAllText(DefinitionFile, strXml, sjis)
+        For Each strSub As String In {"ok", "ng"}
+            If Directory.Exists(Path.Combine(Folder, strSub)) Then Directory.Delete(Path.Combine(Folder, strSub), True)
+            Directory.CreateDirectory(Path.Combine(Folder, strSub))
+        Next
+    End Sub
+
+    ''' <summary>Empties the two tables the program writes.</summary>
+    Friend Sub ClearServices()
+        Exec("DELETE FROM QRSERVICE")
+        Exec("DELETE FROM SQRSERVICE")
+    End Sub
+End Module
