@@ -11,6 +11,7 @@ Friend Module Ui
     Friend ReadOnly Answers As New Queue(Of Action(Of Form))
     Friend ReadOnly Messages As New List(Of String)
     Friend ReadOnly Unanswered As New List(Of String)
+    Private LastSeen As Form
     Friend ReadOnly AppDir As String = Windows.Forms.Application.StartupPath
     Private ReadOnly IniText As String = File.ReadAllText(Path.Combine(AppDir, "INI", "NNS_MATE.xml"))
 
@@ -42,7 +43,11 @@ Friend Module Ui
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         Dim f As Form = Windows.Forms.Application.OpenForms.Cast(Of Form).LastOrDefault(Function(x) x.Modal AndAlso x.Visible)
-        If f Is Nothing Then Exit Sub
+        ' A dialog is answered once it has stayed open for a whole tick: one that closes itself is not.
+        Dim blnSeen As Boolean = f IsNot Nothing AndAlso f Is LastSeen
+        LastSeen = f
+        If Not blnSeen Then Exit Sub
+        LastSeen = Nothing
         Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         If text IsNot Nothing Then Messages.Add(CStr(text.GetValue(f)))
         If Answers.Count = 0 Then
@@ -83,7 +88,7 @@ Friend Module Ui
                End Sub
     End Function
 
-    Private Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
+    Friend Function AllControls(ByVal c As Control) As IEnumerable(Of Control)
         Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
