@@ -26,7 +26,7 @@ Namespace Global.cls共通
             AcceptButton = btnOK
         End Sub
 
-        Private Sub mFrmPassWord_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        Private Sub mFrmPassWord_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
             If Not Visible Then Exit Sub
             mintPassWord = 0
             txtPassWord.Text = ""
