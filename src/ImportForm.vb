@@ -165,6 +165,8 @@ Public Class ImportForm
         ' The definition must be read first. SetDelFile uses items 12 and 13, and sub画面初期化 and the
         ' header use the title and flags it sets.
         Call subXml_画面定義_Read()
+        ' An unreadable definition has closed the form, and FormClosed has released the globals.
+        If IsDisposed Then Exit Sub
         Call SetDelFile()
 
 
@@ -1508,8 +1510,8 @@ Public Class ImportForm
         If System.IO.Directory.Exists(strFolder) Then
             For Each strFileName In System.IO.Directory.GetFiles(strFolder, strFileHead & "_*.csv")
                 'ファイル名の日付による削除処理
-                intFileData = Replace(Replace(System.IO.Path.GetFileName(strFileName), strFileHead & "_", ""), ".csv", "")
-                If intFileData < intDelDate Then
+                ' A file whose suffix is not a date, such as a renamed copy, is kept.
+                If Integer.TryParse(Replace(Replace(System.IO.Path.GetFileName(strFileName), strFileHead & "_", ""), ".csv", ""), intFileData) AndAlso intFileData < intDelDate Then
                     System.IO.File.Delete(strFileName)
                 End If
             Next strFileName

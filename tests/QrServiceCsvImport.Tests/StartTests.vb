@@ -14,6 +14,16 @@ Public Class StartTests
                    Assert.True(File.Exists(DefinitionFile))
                    Assert.Equal(3, gdtbTanto.Rows.Count)
                    Assert.Equal("本店", gdtbTenpo.Rows.Find(1)("NAME"))
+                   form.Close()
+
+                   File.WriteAllText(DefinitionFile, "<broken")
+                   Answers.Enqueue(CloseIt)
+                   Try
+                       Assert.True(Start().IsDisposed)
+                       Assert.Equal("画面定義ファイルの読込みでエラーが発生しました。", Messages.Single())
+                   Finally
+                       File.Delete(DefinitionFile)
+                   End Try
                End Sub)
     End Sub
 
