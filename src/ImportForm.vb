@@ -1155,60 +1155,63 @@ Public Class ImportForm
         CntFP.mcntFPintPbar(1) = 0
         CntFP.cntsubFP_Disp(6)
 
-        While sr.Peek() <> -1  'ファイル終端に達したことを検出
+        ' The reader is closed however the row checks end.
+        Try
+            While sr.Peek() <> -1  'ファイル終端に達したことを検出
 
-            strData = sr.ReadLine()       '１行ずつ読み込み
-            Dim strDatas() As String = Split(strData, ",") '１行ずつ区切文字を取得
+                strData = sr.ReadLine()       '１行ずつ読み込み
+                Dim strDatas() As String = Split(strData, ",") '１行ずつ区切文字を取得
 
-            intCount += 1
+                intCount += 1
 
-            If intCount = 1 Then
-                If gint1LineFlag > 0 Or gint2LineFlag > 0 Then
-                ElseIf intCount = 1 Then
+                If intCount = 1 Then
+                    If gint1LineFlag > 0 Or gint2LineFlag > 0 Then
+                    ElseIf intCount = 1 Then
+                        intLine = intLine + 1
+                        If FncCSV_Data_処理(strData, intLine) = False Then
+                            FncCSV読込処理 = False
+                            Exit While
+                        End If
+                    End If
+                End If
+
+                If intCount = 2 Then
+                    If gint1LineFlag > 0 And gint2LineFlag > 0 Then
+                    Else
+                        intLine = intLine + 1
+                        If FncCSV_Data_処理(strData, intLine) = False Then
+                            FncCSV読込処理 = False
+                            Exit While
+                        End If
+                    End If
+
+                End If
+
+                If intCount > 2 Then
                     intLine = intLine + 1
                     If FncCSV_Data_処理(strData, intLine) = False Then
                         FncCSV読込処理 = False
                         Exit While
                     End If
-                End If
-            End If
 
-            If intCount = 2 Then
-                If gint1LineFlag > 0 And gint2LineFlag > 0 Then
-                Else
-                    intLine = intLine + 1
-                    If FncCSV_Data_処理(strData, intLine) = False Then
-                        FncCSV読込処理 = False
-                        Exit While
-                    End If
                 End If
 
-            End If
 
-            If intCount > 2 Then
-                intLine = intLine + 1
-                If FncCSV_Data_処理(strData, intLine) = False Then
-                    FncCSV読込処理 = False
-                    Exit While
+                ' Labels are refreshed every 100 lines to limit redraw work.
+                If intCount Mod 100 = 0 Then
+                    lblOK_Co.Text = Format(gintOK_Co, "#,##0")
+                    lblNG_Co.Text = Format(gintNG_Co, "#,##0")
+                    lblOK_Co.Refresh()
+                    lblNG_Co.Refresh()
                 End If
 
-            End If
+                CntFP.mcntFPintPbar(1) = intLine
+                CntFP.cntsubFP_Disp(6)
 
-
-            ' Labels are refreshed every 100 lines to limit redraw work.
-            If intCount Mod 100 = 0 Then
-                lblOK_Co.Text = Format(gintOK_Co, "#,##0")
-                lblNG_Co.Text = Format(gintNG_Co, "#,##0")
-                lblOK_Co.Refresh()
-                lblNG_Co.Refresh()
-            End If
-
-            CntFP.mcntFPintPbar(1) = intLine
-            CntFP.cntsubFP_Disp(6)
-
-        End While
-
-        sr.Close()
+            End While
+        Finally
+            sr.Close()
+        End Try
 
 
     End Function
@@ -1375,9 +1378,9 @@ Public Class ImportForm
 
         If intNumeric = 1 Then
             If intZero = 1 Then
-                ' CLng rounds decimals that IsNumeric accepted, and throws OverflowException for
-                ' values outside the Long range.
-                If CLng(strData) = 0 Then
+                ' Decimals that IsNumeric accepted are rounded as CLng rounds them, and values
+                ' outside the Long range are compared as Double.
+                If Math.Round(CDbl(strData)) = 0 Then
                     FncZero_check = False
                 End If
             End If
@@ -1402,7 +1405,7 @@ Public Class ImportForm
             ' 10^4 - 1 = 9999. Negative values pass this test.
             lngMax = Math.Pow(10, intByte) - 1
 
-            If CLng(strData) > lngMax Then
+            If Math.Round(CDbl(strData)) > lngMax Then
                 FncByte_check = False
             End If
 
