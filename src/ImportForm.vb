@@ -1953,7 +1953,8 @@ Public Class ImportForm
         gblnInsert = chkNEW.Checked
         gblnUpdate = chkUPDATE.Checked
 
-        ' Only after a run that succeeded: it archives every row and then deletes the source file.
+        ' Only after a run that succeeded: it archives every row and then, when every row was
+        ' written, deletes the source file.
         If sub実行処理_Main() Then
             Call Fnc実行後処理()
         End If
@@ -2042,9 +2043,10 @@ Public Class ImportForm
 
         ' An existing key is updated only when the update box is checked. A new key is inserted
         ' only when the insert box is checked. Rows that match neither return True and are not
-        ' counted as registered. A failed SELECT leaves dt empty, so the row takes the insert
-        ' path.
-        If dt.Rows.Count > 0 Then
+        ' counted as registered. A failed SELECT fails the row, which stops the run.
+        If intRtn = False Then
+            FncWrite_Item_main = False
+        ElseIf dt.Rows.Count > 0 Then
             If gblnUpdate Then
                 FncWrite_Item_main = UpdateQRSERVICE(intLine)
                 gintTouroku_Co += 1
@@ -2083,7 +2085,7 @@ Public Class ImportForm
             If dt.Rows.Count > 0 Then
                 strHensyuu = MakeUpdateSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM, gudtQRSV(intLine).mlngCD, 0)
                 InsertQRSERVICE = ExecSql(strHensyuu)
-            Else
+            ElseIf InsertQRSERVICE Then
                 strHensyuu = MakeInsertSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM, gudtQRSV(intLine).mlngCD)
                 InsertQRSERVICE = ExecSql(strHensyuu)
             End If
@@ -2115,7 +2117,7 @@ Public Class ImportForm
             If dt.Rows.Count > 0 Then
                 strHensyuu = MakeUpdateSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM, gudtQRSV(intLine).mlngCD, 0)
                 UpdateQRSERVICE = ExecSql(strHensyuu)
-            Else
+            ElseIf UpdateQRSERVICE Then
                 strHensyuu = MakeInsertSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM, gudtQRSV(intLine).mlngCD)
                 UpdateQRSERVICE = ExecSql(strHensyuu)
             End If
@@ -2172,7 +2174,7 @@ Public Class ImportForm
                     ' the original line unchanged.
                     strdata = "正常," & Format(intCount, "#0") & "," & Format(gudtQRSV(intCount).mintSyoriDate, "00000000") & "," & Format(gudtQRSV(intCount).mintSyoriTime, "00000000") & "," & strdata
 
-                    gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strdata)
+                    If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strdata) = False Then Fnc実行後処理_Go = False
 
                 Else
                     gobjCommDB.mstrCSV_Write_File_Name = gstrNGFile
@@ -2185,7 +2187,7 @@ Public Class ImportForm
                         strdata = "処理エラー," & Format(intCount, "#0") & "," & Replace(gudtQRSV(intCount).mstrErr, ",", "") & "," & strdata
                     End If
 
-                    gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strdata)
+                    If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, strdata) = False Then Fnc実行後処理_Go = False
 
                 End If
                 CntFP.mcntFPintPbar(1) = intCount

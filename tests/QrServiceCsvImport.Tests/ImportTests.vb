@@ -86,6 +86,9 @@ Public Class ImportTests
                    ClearServices()
                    Exec("INSERT INTO QRSERVICE (KAISYA, KC_QRSV_ID, KC_QRTY_NM, JAN) VALUES (1, '02', '既存', 5)")
                    Dim strFile As String = Csv("new-only.csv", "1,新規,11", "2,既存,22")
+                   PointDefinitionAt(strFile)
+                   ' The OK archive cannot be written, so the source must stay.
+                   Directory.Delete(Path.Combine(Folder, "ok"))
                    Dim form As ImportForm = Start()
                    Answers.Enqueue(FileName(strFile))
                    Answers.Enqueue(CloseIt)
@@ -97,7 +100,9 @@ Public Class ImportTests
                    Assert.Equal(1, Query("SELECT JAN FROM QRSERVICE WHERE KC_QRSV_ID = '01'").Rows.Count)
                    Assert.Equal(1, Query("SELECT JAN FROM SQRSERVICE").Rows.Count)
                    Assert.Equal(1, gintTouroku_Co)
+                   Assert.True(File.Exists(strFile))
                End Sub)
+        File.Delete(DefinitionFile)
     End Sub
 
     <Fact>
