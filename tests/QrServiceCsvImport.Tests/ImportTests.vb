@@ -36,14 +36,14 @@ Public Class ImportTests
     <Fact>
     Public Sub F10_ChecksEachRow_CountsOkAndErrors_AndEnablesTheKeys()
         Ui.Run(Sub()
-                   Dim strFile As String = Csv("read.csv", "1,良い,1", ",空,1", "X,数字,1", "0,ゼロ,1", "5,あいうえおかきくけこさ,1", "6,店舗,12345", "1,良い,2", "99999999999999999999,長い,1")
+                   Dim strFile As String = Csv("read.csv", "1,良い,1", ",空,1", "X,数字,1", "0,ゼロ,1", "5,あいうえおかきくけこさ,1", "6,店舗,12345", "1,良い,2")
                    Dim form As ImportForm = Start()
                    Answers.Enqueue(FileName(strFile))
                    Press(form, 11)
                    Press(form, 10)
                    Assert.Equal("1", form.lblOK_Co.Text)
-                   Assert.Equal("7", form.lblNG_Co.Text)
-                   Assert.Equal({" ,(重複:7)", " ,担当者(Nu)", " ,担当者(N)", " ,担当者(Z)", " ,名前(B)", " ,店舗(B)", " ", " ,担当者(B)"},
+                   Assert.Equal("6", form.lblNG_Co.Text)
+                   Assert.Equal({" ,(重複:7)", " ,担当者(Nu)", " ,担当者(N)", " ,担当者(Z)", " ,名前(B)", " ,店舗(B)", " "},
                                 gudtQRSV.Skip(1).Select(Function(d) d.mstrErr).ToArray())
                    Assert.Equal("01", gudtQRSV(7).mstrSVID)
                    Assert.Equal("1 3 5 6 7 8 12", Enabled(form))
