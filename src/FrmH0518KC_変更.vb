@@ -56,9 +56,9 @@ Public Class FrmH0518KC_変更
         Dim objXml As ValueType
 
         Select Case e
-            Case 1
+            Case C_終了
                 Me.Close()
-            Case 12
+            Case C_実行
                 objXml = mXml画面定義
                 For intI = 0 To 12
                     mfld定義(intI).SetValue(objXml, txt定義(intI).Text)

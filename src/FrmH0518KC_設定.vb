@@ -55,9 +55,9 @@ Public Class FrmH0518KC_設定
 
     Private Sub CntFP_cntFkey_Down(ByVal e As Integer) Handles CntFP.cntFkey_Down
         Select Case e
-            Case 1
+            Case C_終了
                 Me.Close()
-            Case 12
+            Case C_実行
                 gstrIniCSV_READ_PATH = txtCSV_READ_PATH.Text
                 gintIniCSV_READ_Last = If(chkCSV_READ_Last.Checked, 1, 0)
                 gstrIniCSV_WRITE_PATH = txtCSV_WRITE_PATH.Text

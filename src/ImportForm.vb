@@ -388,16 +388,16 @@ Public Class ImportForm
         Dim FrmH0518KC_変更フォーム As FrmH0518KC_変更
 
         Select Case e
-            Case 1
+            Case C_終了
                 Me.Close()
-            Case 3
+            Case C_中止
                 Call sub画面初期化()
-            Case 5
+            Case C_表示
                 FrmPrint = New mFrmRptPrint
                 gintPrintType = 1
                 FrmPrint.ShowDialog()
                 FrmPrint = Nothing
-            Case 6
+            Case C_印字
                 FrmPrint = New mFrmRptPrint
                 gintPrintType = 2
 
@@ -422,7 +422,7 @@ Public Class ImportForm
 
                 CntFP.cntsubFP_Disp(5)
 
-            Case 7
+            Case C_ＰＤＦ
                 FrmPrint = New mFrmRptPrint
                 With gobjCommDB
                     If .FncGET_MSG(28, 28) Then
@@ -441,11 +441,11 @@ Public Class ImportForm
 
                 End If
 
-            Case 8
+            Case C_ＣＳＶ
                 Call subＣＳＶ書出処理()
                 CntFP.mcntFPstrMsg = ""
                 CntFP.cntsubFP_Disp(5)
-            Case 11
+            Case C_検索
                 ' After a file is chosen, only F1, F3 and F10 stay enabled, so F10 (read) is the
                 ' only way forward.
                 If FncCSV検索処理() = False Then
@@ -454,28 +454,28 @@ Public Class ImportForm
                     txtCSV_File.Text = gstrCSV_File_Name
                     lblRead_Co.Text = Format(gstrCSV_File_Co, "#,##0")
 
-                    Fkey(1) = True
-                    Fkey(3) = True
-                    Fkey(5) = False
-                    Fkey(6) = False
-                    Fkey(7) = False
-                    Fkey(8) = False
-                    Fkey(9) = False
-                    Fkey(10) = True
-                    Fkey(9) = False
-                    Fkey(11) = False
-                    Fkey(12) = False
-                    Fkey(13) = False
-                    Fkey(21) = False
-                    Fkey(17) = False
+                    Fkey(C_終了) = True
+                    Fkey(C_中止) = True
+                    Fkey(C_表示) = False
+                    Fkey(C_印字) = False
+                    Fkey(C_ＰＤＦ) = False
+                    Fkey(C_ＣＳＶ) = False
+                    Fkey(C_確認) = False
+                    Fkey(C_読込) = True
+                    Fkey(C_確認) = False
+                    Fkey(C_検索) = False
+                    Fkey(C_実行) = False
+                    Fkey(C_担当) = False
+                    Fkey(C_変更) = False
+                    Fkey(C_設定) = False
 
                     Call subFkey_Function()
 
-                    Call CntFP.cntsubFP_Focus(10)
+                    Call CntFP.cntsubFP_Focus(C_読込)
 
                 End If
 
-            Case 10
+            Case C_読込
                 If FncCSV読込処理(gstrCSV_File_Name) = False Then
                     Call sub画面初期化()
                 Else
@@ -484,59 +484,59 @@ Public Class ImportForm
                     lblOK_Co.Text = Format(gintOK_Co, "#0")
                     lblNG_Co.Text = Format(gintNG_Co, "#0")
 
-                    Fkey(1) = True
-                    Fkey(3) = True
+                    Fkey(C_終了) = True
+                    Fkey(C_中止) = True
                     ' Error output keys are enabled only when there are error rows, and F12 only
                     ' when there are valid rows.
                     If gintNG_Co = 0 Then
-                        Fkey(5) = False
-                        Fkey(6) = False
-                        Fkey(7) = False
-                        Fkey(8) = False
+                        Fkey(C_表示) = False
+                        Fkey(C_印字) = False
+                        Fkey(C_ＰＤＦ) = False
+                        Fkey(C_ＣＳＶ) = False
                     Else
-                        Fkey(5) = True
-                        Fkey(6) = True
-                        Fkey(7) = True
-                        Fkey(8) = True
+                        Fkey(C_表示) = True
+                        Fkey(C_印字) = True
+                        Fkey(C_ＰＤＦ) = True
+                        Fkey(C_ＣＳＶ) = True
                     End If
-                    Fkey(10) = False
-                    Fkey(9) = False
-                    Fkey(11) = False
+                    Fkey(C_読込) = False
+                    Fkey(C_確認) = False
+                    Fkey(C_検索) = False
                     If gintOK_Co = 0 Then
-                        Fkey(12) = False
+                        Fkey(C_実行) = False
                     Else
-                        Fkey(12) = True
+                        Fkey(C_実行) = True
                     End If
-                    Fkey(13) = False
-                    Fkey(21) = False
-                    Fkey(17) = False
+                    Fkey(C_担当) = False
+                    Fkey(C_変更) = False
+                    Fkey(C_設定) = False
 
                     Call subFkey_Function()
 
-                    Call CntFP.cntsubFP_Focus(12)
+                    Call CntFP.cntsubFP_Focus(C_実行)
                 End If
 
-            Case 12
+            Case C_実行
                 Call sub実行処理()
 
-            Case 13
+            Case C_担当
                 mblnChk_Cancel = True
                 Call subHome_Key_Down(0)
 
-            Case 17
+            Case C_設定
                 FrmH0518KC_設定フォーム = New FrmH0518KC_設定
                 FrmH0518KC_設定フォーム.ShowDialog()
                 FrmH0518KC_設定フォーム = Nothing
                 CntFP.cntsubFP_Disp(1)
 
-            Case 9
+            Case C_確認
                 FrmH0518KC_変更フォーム = New FrmH0518KC_変更
                 ' Opened read-only for viewing the definition.
                 FrmH0518KC_変更フォーム.gblnRead_only = True
                 FrmH0518KC_変更フォーム.ShowDialog()
                 FrmH0518KC_変更フォーム = Nothing
                 CntFP.cntsubFP_Disp(1)
-            Case 21
+            Case C_変更
                 FrmH0518KC_変更フォーム = New FrmH0518KC_変更
                 FrmH0518KC_変更フォーム.mXml画面定義.Xml名称 = mXml画面定義.Xml名称
                 FrmH0518KC_変更フォーム.mXml画面定義.Xmlタイトル = mXml画面定義.Xmlタイトル
@@ -2246,19 +2246,19 @@ Public Class ImportForm
 
         ' Initial state: F1, F3, F9, F11, F13, F17 and F21 are enabled, and read, execute and
         ' error output are disabled.
-        Fkey(1) = True
-        Fkey(3) = True
-        Fkey(5) = False
-        Fkey(6) = False
-        Fkey(7) = False
-        Fkey(8) = False
-        Fkey(10) = False
-        Fkey(9) = True
-        Fkey(11) = True
-        Fkey(12) = False
-        Fkey(13) = True
-        Fkey(17) = True
-        Fkey(21) = True
+        Fkey(C_終了) = True
+        Fkey(C_中止) = True
+        Fkey(C_表示) = False
+        Fkey(C_印字) = False
+        Fkey(C_ＰＤＦ) = False
+        Fkey(C_ＣＳＶ) = False
+        Fkey(C_読込) = False
+        Fkey(C_確認) = True
+        Fkey(C_検索) = True
+        Fkey(C_実行) = False
+        Fkey(C_担当) = True
+        Fkey(C_設定) = True
+        Fkey(C_変更) = True
 
         Call subFkey_Function()
 
