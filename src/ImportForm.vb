@@ -1243,8 +1243,8 @@ Public Class ImportForm
         If strDatas.Length < gintMax_colam Then
             ' A row shorter than gintMax_colam is marked as an error and returns False, which ends
             ' the read in FncCSV読込処理.
-            FncFncCSV_Data_Set(intLine, 90, "1")  '処理フラグ
-            FncFncCSV_Data_Set(intLine, 91, "全体長(" & strDatas.Length & ")")  '処理フラグ
+            FncCSV_Data_Set(intLine, 90, "1")  '処理フラグ
+            FncCSV_Data_Set(intLine, 91, "全体長(" & strDatas.Length & ")")  '処理フラグ
             FncCSV_Data_処理 = False
         Else
             For intLC = 0 To gintMax_colam - 1
@@ -1325,7 +1325,7 @@ Public Class ImportForm
         End With
 
         ' An empty value is an error only when the null field is non-zero. Otherwise it becomes "
-        ' " or "0", but that value is not passed to FncFncCSV_Data_Set, so the record keeps what
+        ' " or "0", but that value is not passed to FncCSV_Data_Set, so the record keeps what
         ' SubGobjQRSV_New gave it.
         If strData = vbNullString Then
 
@@ -1336,8 +1336,8 @@ Public Class ImportForm
                     strData = "0"
                 End If
             Else
-                FncFncCSV_Data_Set(intLine, 90, "1")
-                FncFncCSV_Data_Set(intLine, 91, strName & "(Nu)")
+                FncCSV_Data_Set(intLine, 90, "1")
+                FncCSV_Data_Set(intLine, 91, strName & "(Nu)")
             End If
         ElseIf FncNumeric_check(strData, intNumeric) = True Then
             'Numericチェック
@@ -1345,18 +1345,18 @@ Public Class ImportForm
                 'Zeroチェック
                 If FncByte_check(strData, intByte, intNumeric) = True Then
                     'Byteチェック
-                    FncFncCSV_Data_Set(intLine, intXml, strData)
+                    FncCSV_Data_Set(intLine, intXml, strData)
                 Else
-                    FncFncCSV_Data_Set(intLine, 90, "1")
-                    FncFncCSV_Data_Set(intLine, 91, strName & "(B)")
+                    FncCSV_Data_Set(intLine, 90, "1")
+                    FncCSV_Data_Set(intLine, 91, strName & "(B)")
                 End If
             Else
-                FncFncCSV_Data_Set(intLine, 90, "1")
-                FncFncCSV_Data_Set(intLine, 91, strName & "(Z)")
+                FncCSV_Data_Set(intLine, 90, "1")
+                FncCSV_Data_Set(intLine, 91, strName & "(Z)")
             End If
         Else
-            FncFncCSV_Data_Set(intLine, 90, "1")
-            FncFncCSV_Data_Set(intLine, 91, strName & "(N)")
+            FncCSV_Data_Set(intLine, 90, "1")
+            FncCSV_Data_Set(intLine, 91, strName & "(N)")
 
             'Error
         End If
@@ -1413,8 +1413,8 @@ Public Class ImportForm
 
     End Function
 
-    Private Function FncFncCSV_Data_Set(ByVal intLine As Integer, ByVal intXml As Integer, ByVal strData As String) As Boolean
-        FncFncCSV_Data_Set = True
+    Private Function FncCSV_Data_Set(ByVal intLine As Integer, ByVal intXml As Integer, ByVal strData As String) As Boolean
+        FncCSV_Data_Set = True
 
         Dim strName As String = ""
         Dim intCheck As Integer = 0
