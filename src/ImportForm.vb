@@ -452,7 +452,7 @@ Public Class ImportForm
                     Call sub画面初期化()
                 Else
                     txtCSV_File.Text = gstrCSV_File_Name
-                    lblRead_Co.Text = Format(gstrCSV_File_Co, "#,##0")
+                    lblRead_Co.Text = Format(gintCSV_File_Co, "#,##0")
 
                     Fkey(C_終了) = True
                     Fkey(C_中止) = True
@@ -767,7 +767,7 @@ Public Class ImportForm
         End If
         txtCSV_File.Text = gstrCSV_File_Name
 
-        lblRead_Co.Text = Format(gstrCSV_File_Co, "#,##0")
+        lblRead_Co.Text = Format(gintCSV_File_Co, "#,##0")
 
         If FncCSV読込処理(gstrCSV_File_Name) = False Then
             Return -2
@@ -1116,7 +1116,7 @@ Public Class ImportForm
                     MsgBox("有効なデーターがありません。")
                     btYesno = False
                 Else
-                    gstrCSV_File_Co = intCount
+                    gintCSV_File_Co = intCount
                 End If
             End If
 
@@ -1974,7 +1974,7 @@ Public Class ImportForm
         Dim FncWriteItemMainFlag As Boolean
         Dim Fnc_Main_Flag As Boolean
         Dim intWrite_Co As Integer
-        ' The label text set from gstrCSV_File_Co is read back as the row count, so it must still
+        ' The label text set from gintCSV_File_Co is read back as the row count, so it must still
         ' hold that count, and gudtQRSV must have that many entries.
         intMaxCount = lblRead_Co.Text
         FncWriteItemMainFlag = True

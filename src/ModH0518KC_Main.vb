@@ -116,7 +116,7 @@ Module ModH0518KC_Main
     Public gstrOKFile As String
     Public gstrNGFile As String
     Public gstrCSV_File_Name As String
-    Public gstrCSV_File_Co As Integer
+    Public gintCSV_File_Co As Integer
     Public gstrCSV_File_Path As String
     Public gblnAutoExecute As Boolean
     Public gintOK_Co As Integer
