@@ -2039,7 +2039,7 @@ Public Class ImportForm
 
         strHensyuu = MakeGetQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM)
 
-        intRtn = SetDBDate(strHensyuu, dt)
+        intRtn = SetDBData(strHensyuu, dt)
 
         ' An existing key is updated only when the update box is checked. A new key is inserted
         ' only when the insert box is checked. Rows that match neither return True and are not
@@ -2081,7 +2081,7 @@ Public Class ImportForm
         If InsertQRSERVICE = True Then
             dt = New DataTable
             strHensyuu = MakeGetSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM)
-            InsertQRSERVICE = SetDBDate(strHensyuu, dt)
+            InsertQRSERVICE = SetDBData(strHensyuu, dt)
             If dt.Rows.Count > 0 Then
                 strHensyuu = MakeUpdateSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM, gudtQRSV(intLine).mlngCD, 0)
                 InsertQRSERVICE = ExecSql(strHensyuu)
@@ -2113,7 +2113,7 @@ Public Class ImportForm
         If UpdateQRSERVICE = True Then
             dt = New DataTable
             strHensyuu = MakeGetSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM)
-            UpdateQRSERVICE = SetDBDate(strHensyuu, dt)
+            UpdateQRSERVICE = SetDBData(strHensyuu, dt)
             If dt.Rows.Count > 0 Then
                 strHensyuu = MakeUpdateSQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM, gudtQRSV(intLine).mlngCD, 0)
                 UpdateQRSERVICE = ExecSql(strHensyuu)
@@ -2395,13 +2395,13 @@ Public Class ImportForm
         MakeUpdateSQRSERVICE &= "  AND  KC_QRTY_NM =  '" & Replace(strTypeNm, "'", "''") & "' "
     End Function
 #End Region
-#Region "DATE　SELECT ＆　EXECUTE"
+#Region "DATA　SELECT ＆　EXECUTE"
     '********************************************************************************
     'メモ：DataTableへデータをセットする
     '********************************************************************************
-    Private Function SetDBDate(ByVal strSql As String, ByRef dt As DataTable) As Boolean
+    Private Function SetDBData(ByVal strSql As String, ByRef dt As DataTable) As Boolean
 
-        SetDBDate = True
+        SetDBData = True
         drdMate = Nothing
 
         Try
@@ -2415,7 +2415,7 @@ Public Class ImportForm
             dt.Load(drdMate)
 
         Catch ex As Exception
-            SetDBDate = False
+            SetDBData = False
         End Try
 
     End Function
