@@ -432,7 +432,7 @@ Public Class ImportForm
 
                 CntFP.cntsubFP_Disp(5)
                 ' The PDF view opens only when a target file was chosen, which is status 0.
-                intRtn = subPDFFile_Out()
+                intRtn = FncPDFFile_Out()
 
                 If intRtn = 0 Then
                     gintPrintType = 3
@@ -1890,7 +1890,7 @@ Public Class ImportForm
     End Sub
 #End Region
 
-    Private Function subPDFFile_Out() As Integer
+    Private Function FncPDFFile_Out() As Integer
         Dim strFileName As String
         Dim intStatus As Integer
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -1955,7 +1955,7 @@ Public Class ImportForm
 
         ' Only after a run that succeeded: it archives every row and then, when every row was
         ' written, deletes the source file.
-        If sub実行処理_Main() Then
+        If Fnc実行処理_Main() Then
             Call Fnc実行後処理()
         End If
 
@@ -1967,7 +1967,7 @@ Public Class ImportForm
     ''' </summary>
     ''' <remarks></remarks>
     ''' ***************************************************************
-    Private Function sub実行処理_Main() As Boolean
+    Private Function Fnc実行処理_Main() As Boolean
 
         Dim intCount As Integer
         Dim intMaxCount As Integer

@@ -3,7 +3,7 @@ Imports GrapeCity.ActiveReports.Export.Pdf.Section
 ''' <summary>
 ''' エラーリスト出力: builds the report of the error rows of gudtQRSV and, by gintPrintType, shows
 ''' it until closed (1), prints it to the definition's printer (2) or exports it as PDF to the
-''' file subPDFFile_Out chose (3).
+''' file FncPDFFile_Out chose (3).
 ''' </summary>
 Public Class mFrmRptPrint
     Inherits Form
