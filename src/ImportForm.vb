@@ -2035,16 +2035,16 @@ Public Class ImportForm
         FncWrite_Item_main = True
         Dim strHensyuu As String = ""
         Dim dt As New DataTable
-        Dim intRtn As Object
+        Dim blnRtn As Boolean
 
         strHensyuu = MakeGetQRSERVICE(gudtQRSV(intLine).mstrSVID, gudtQRSV(intLine).mstrTypeNM)
 
-        intRtn = SetDBData(strHensyuu, dt)
+        blnRtn = SetDBData(strHensyuu, dt)
 
         ' An existing key is updated only when the update box is checked. A new key is inserted
         ' only when the insert box is checked. Rows that match neither return True and are not
         ' counted as registered. A failed SELECT fails the row, which stops the run.
-        If intRtn = False Then
+        If blnRtn = False Then
             FncWrite_Item_main = False
         ElseIf dt.Rows.Count > 0 Then
             If gblnUpdate Then
