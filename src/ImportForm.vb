@@ -2334,7 +2334,7 @@ Public Class ImportForm
         MakeUpdateQRSERVICE &= " AND  KC_QRTY_NM = '" & Replace(strTypeNm, "'", "''") & "' "
     End Function
 #End Region
-#Region "QRSERVICE"
+#Region "SQRSERVICE"
     ''' ***************************************************************
     ''' <summary>
     ''' SQRSERVICE SELECT
