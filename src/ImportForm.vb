@@ -462,7 +462,6 @@ Public Class ImportForm
                     Fkey(C_ＣＳＶ) = False
                     Fkey(C_確認) = False
                     Fkey(C_読込) = True
-                    Fkey(C_確認) = False
                     Fkey(C_検索) = False
                     Fkey(C_実行) = False
                     Fkey(C_担当) = False
@@ -933,10 +932,6 @@ Public Class ImportForm
 
         Dim intI As Integer
         Dim strData As String
-
-        intI = 0
-
-        fncCSV_Write_Item = True
 
         ' Index 0 is unused, so the maximum is Length - 1.
         CntFP.mcntFPintPbar(0) = gudtQRSV.Length - 1 '← プログレスバーの最大値
@@ -2282,7 +2277,6 @@ Public Class ImportForm
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function MakeGetQRSERVICE(ByVal strSeviceId As String, ByVal strTypeNm As String) As String
-        MakeGetQRSERVICE = ""
         MakeGetQRSERVICE = " SELECT "
         MakeGetQRSERVICE &= "  NVL(JAN     , 0  ) AS JAN"
         MakeGetQRSERVICE &= " FROM QRSERVICE "
@@ -2342,7 +2336,6 @@ Public Class ImportForm
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function MakeGetSQRSERVICE(ByVal strSeviceId As String, ByVal strTypeNm As String) As String
-        MakeGetSQRSERVICE = ""
         MakeGetSQRSERVICE = " SELECT "
         MakeGetSQRSERVICE &= "  NVL(JAN     , 0  ) AS JAN"
         MakeGetSQRSERVICE &= " FROM SQRSERVICE "
