@@ -778,7 +778,6 @@ Public Class ImportForm
 #End Region
 
     Private Sub subＣＳＶ書出処理()
-        Dim strFileName As String
         Dim intStatus As Integer
 
         With gobjCommDB
@@ -804,7 +803,6 @@ Public Class ImportForm
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         If intStatus = 0 Then
@@ -1155,7 +1153,6 @@ Public Class ImportForm
             While sr.Peek() <> -1  'ファイル終端に達したことを検出
 
                 strData = sr.ReadLine()       '１行ずつ読み込み
-                Dim strDatas() As String = Split(strData, ",") '１行ずつ区切文字を取得
 
                 intCount += 1
 
@@ -1225,8 +1222,6 @@ Public Class ImportForm
         Dim intXml As Integer
         Dim intLC As Integer
         Dim strDatas() As String = Split(strData, ",") '１行ずつ区切文字を取得
-        Dim strSvID As String
-        Dim strTypeName As String
 
         ' Index 0 stays a placeholder, and entry n is the nth data row, filled as the rows are
         ' read.
@@ -1262,8 +1257,6 @@ Public Class ImportForm
         End If
 
         Dim intLC2 As Integer
-        Dim strSVID2 As String = ""
-        Dim strTypeName2 As String = ""
         If gudtQRSV(intLine).mintERR = 0 Then
             ' Duplicate rule: the key is service ID plus type name. On a match, the earlier row
             ' becomes the error and this row stays valid, so the last occurrence of a key is the
@@ -1272,10 +1265,8 @@ Public Class ImportForm
             ' Only row 7 is written.
             For intLC2 = 1 To intLine - 1
                 If gudtQRSV(intLC2).mintERR <> 1 Then
-                    strSVID2 = gudtQRSV(intLC2).mstrSVID
-                    strTypeName2 = gudtQRSV(intLC2).mstrTypeNM
                     With gudtQRSV(intLine)
-                        If strSVID2 = .mstrSVID And strTypeName2 = .mstrTypeNM Then
+                        If gudtQRSV(intLC2).mstrSVID = .mstrSVID And gudtQRSV(intLC2).mstrTypeNM = .mstrTypeNM Then
                             gudtQRSV(intLC2).mintERR = 1
                             With gudtQRSV(intLC2)
                                 .mstrErr = .mstrErr & ",(重複:" & Format(intLine, "0") & ")"
@@ -1412,13 +1403,11 @@ Public Class ImportForm
         FncCSV_Data_Set = True
 
         Dim strName As String = ""
-        Dim intCheck As Integer = 0
 
         ' Items 90 and 91 are not definition entries. 90 marks the row as an error, and 91 appends
         ' text after a comma, so no name is looked up for them.
         If intXml < 90 Then
             strName = Trim(gudt項目Data(intXml).strName)
-            intCheck = gudt項目Data(intXml).intCheck
         End If
 
         With gudtQRSV(intLine)
@@ -1886,7 +1875,6 @@ Public Class ImportForm
 #End Region
 
     Private Function FncPDFFile_Out() As Integer
-        Dim strFileName As String
         Dim intStatus As Integer
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
         gobjCommDB.mstrCSV_Write_Path = gstrIniPDF_PATH
@@ -1897,7 +1885,6 @@ Public Class ImportForm
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        strFileName = gobjCommDB.mstrCSV_Write_File_Name
         intStatus = gobjCommDB.mintCSV_Write_Status
 
         If intStatus = 0 Then
