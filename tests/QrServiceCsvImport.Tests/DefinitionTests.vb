@@ -1,4 +1,4 @@
-''' <summary>Jobs 10 and 11: definition shown (F9) and changed (Shift+F9), settings (Shift+F5).</summary>
+''' <summary>Definition shown (F9) and changed (Shift+F9), settings (Shift+F5).</summary>
 Public Class DefinitionTests
 
     <Fact>

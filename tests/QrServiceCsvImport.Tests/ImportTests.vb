@@ -1,4 +1,4 @@
-''' <summary>Jobs 4 to 7, 9 and 12: F11 choose, F10 read, F12 execute, F3 cancel, F8 error CSV, command line.</summary>
+''' <summary>F11 choose, F10 read, F12 execute, F3 cancel, F8 error CSV, command line.</summary>
 Public Class ImportTests
 
     <Fact>

@@ -1,6 +1,6 @@
 Imports System.Text.RegularExpressions
 
-''' <summary>Job 8: the error report shown (F5), printed (F6) and exported as PDF (F7).</summary>
+''' <summary>The error report shown (F5), printed (F6) and exported as PDF (F7).</summary>
 Public Class ReportTests
     Private Const ErrorRow As String = "^2 +1 +数字 +,担当者\(N\)$"
 

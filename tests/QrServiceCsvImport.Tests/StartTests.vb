@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 3: start, F1 close, Shift+F1 operator change.</summary>
+''' <summary>Start, F1 close, Shift+F1 operator change.</summary>
 Public Class StartTests
 
     <Fact>
