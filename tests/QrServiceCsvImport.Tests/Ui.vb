@@ -84,7 +84,7 @@ Friend Module Ui
         Return Sub(f)
                    Dim box As ComboBox = AllControls(f).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType() Is GetType(ComboBox))
                    box.Text = strFile
-                   CType(f.AcceptButton, Button).PerformClick()
+                   f.AcceptButton.PerformClick()
                End Sub
     End Function
 
